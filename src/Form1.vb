@@ -155,7 +155,8 @@ Public Class Form1
         KeyMap.Add(Keys.X, &H0)
         KeyMap.Add(Keys.C, &HB)
         KeyMap.Add(Keys.V, &HF)
-        'Show our window to the user!
+        'Show our window to the user! Under Mono, Show maps a form during Load only once it is hidden.
+        Me.Visible = False
         Me.Show()
         Dim Almanac As DateTime = System.DateTime.Now
         ' The Load handler drives the whole emulator. DoEvents keeps menus, keys and the timer
