@@ -511,13 +511,15 @@ Public Class Form1
         MenuItem7.Enabled = False
         MenuItem8.Enabled = False
         Dim j As Object = 0
+        FileOpen(1, OpenFileDialog1.FileName, OpenMode.Binary, OpenAccess.Read)
         While j < FileLen(OpenFileDialog1.FileName)
             Seek(1, j + 1)
-            FileGet(1, FileByteCode(j))
+            FileGet(1, FileByteCode(&H200 + j))
             Seek(1, j + 2)
-            If j + 1 < FileLen(OpenFileDialog1.FileName) Then FileGet(1, FileByteCode(j + 1))
+            If j + 1 < FileLen(OpenFileDialog1.FileName) Then FileGet(1, FileByteCode(&H200 + j + 1))
             j += 2
         End While
+        FileClose(1)
         j = 0
         While j < 2048
             ScreenBuffer(j) = 0
