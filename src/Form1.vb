@@ -176,6 +176,7 @@ Public Class Form1
                     ' Pausing stops the same failing instruction from raising a message box on
                     ' every pass. Go resumes from the current program counter.
                     GoFlag = RunningFlag.Paused
+                    MenuItem6.Enabled = True
                     MessageBox.Show(Me, "Error: " & ex.Message, "Whoops", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End Try
             End If
