@@ -281,7 +281,7 @@ Partial Class Form1
         'ProgramTimer
         '
         Me.ProgramTimer.Enabled = True
-        Me.ProgramTimer.Interval = 17
+        Me.ProgramTimer.Interval = 15
         '
         'txtCurrentKey
         '

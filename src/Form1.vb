@@ -563,7 +563,7 @@ Public Class Form1
     End Sub
 
     Private Sub ProgramTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProgramTimer.Tick
-        ' The 17 ms timer gives roughly 60 ticks per second, and both timers stop at 0.
+        ' The 15 ms timer gives roughly 60 ticks per second, and both timers stop at 0.
         If DelayTimer > 0 Then DelayTimer -= 1
         If SoundTimer > 0 Then SoundTimer -= 1
 
