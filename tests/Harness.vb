@@ -31,7 +31,7 @@ Module Harness
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
-    ' The next modal box that opens is handed to answer from inside its own loop; gives back its title.
+    ' The next modal box that opens is handed to reply from inside its own loop; gives back its title.
     Function Answer(reply As Action(Of Form)) As Func(Of String)
         Dim title As String = Nothing
         Dim watcher As New Timer With {.Interval = 100}
@@ -54,9 +54,12 @@ Module Harness
         Return Answer(Sub(box) box.AcceptButton.PerformClick())
     End Function
 
-    ' File › Open ROM, with the dialog answered by a file that holds the words given.
+    ' File › Open ROM, with the dialog answered by a file that holds the words given. The file is
+    ' alone in its folder: Mono's dialog can deadlock when Open is clicked while it still makes
+    ' thumbnails of the images beside the file.
     Sub OpenRom(form As Form1, ParamArray words() As Integer)
-        Dim path As String = IO.Path.GetTempFileName()
+        Dim folder As IO.DirectoryInfo = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName()))
+        Dim path As String = IO.Path.Combine(folder.FullName, "rom.ch8")
         IO.File.WriteAllBytes(path, words.SelectMany(Function(w) {CByte(w >> 8), CByte(w And &HFF)}).ToArray())
         form.OpenFileDialog1.FileName = path
         Accept()
