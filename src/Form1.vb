@@ -91,7 +91,7 @@ Public Class Form1
             BC.CopyTo(FileByteCode, 0)
             Dim ToCopy() As Byte
             Dim ToStartCopy As Object = 0
-            Dim GrugolTheInept As New System.IO.BinaryReader(New System.IO.FileStream(OpenFileDialog1.FileName, FileMode.Open))
+            Dim GrugolTheInept As New System.IO.BinaryReader(New System.IO.FileStream(OpenFileDialog1.FileName, FileMode.Open, FileAccess.Read))
             ToCopy = GrugolTheInept.ReadBytes(GrugolTheInept.BaseStream.Length())
             GrugolTheInept.Close()
             ' Programs always start at &H200, matching the program counter set above.

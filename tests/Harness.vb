@@ -54,16 +54,20 @@ Module Harness
         Return Answer(Sub(box) box.AcceptButton.PerformClick())
     End Function
 
-    ' File › Open ROM, with the dialog answered by a file that holds the words given. The file is
-    ' alone in its folder: Mono's dialog can deadlock when Open is clicked while it still makes
-    ' thumbnails of the images beside the file.
+    ' File › Open ROM, with the dialog answered by a read-only file that holds the words given. The
+    ' file is alone in its folder: Mono's dialog can deadlock when Open is clicked while it still
+    ' makes thumbnails of the images beside the file. Root may write to a read-only file, so the
+    ' file is also held open by a reader that shares it for reading alone.
     Sub OpenRom(form As Form1, ParamArray words() As Integer)
         Dim folder As IO.DirectoryInfo = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName()))
         Dim path As String = IO.Path.Combine(folder.FullName, "rom.ch8")
         IO.File.WriteAllBytes(path, words.SelectMany(Function(w) {CByte(w >> 8), CByte(w And &HFF)}).ToArray())
+        IO.File.SetAttributes(path, IO.FileAttributes.ReadOnly)
         form.OpenFileDialog1.FileName = path
         Accept()
-        form.MenuItem2.PerformClick()
+        Using reader As New IO.FileStream(path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            form.MenuItem2.PerformClick()
+        End Using
     End Sub
 
     Sub RunSteps(form As Form1, count As Integer)
