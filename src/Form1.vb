@@ -102,7 +102,7 @@ Public Class Form1
                 ToStartCopy += 1
             End While
             ToStartCopy = 0
-            While ToStartCopy < 15
+            While ToStartCopy < 16
                 Vary(ToStartCopy) = 0
                 ToStartCopy += 1
             End While
@@ -527,7 +527,7 @@ Public Class Form1
             j += 1
         End While
         j = 0
-        While j < 15
+        While j < 16
             Vary(j) = 0
             j += 1
         End While
