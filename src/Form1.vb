@@ -25,7 +25,7 @@ Public Class Form1
     End Enum
     Dim GoFlag As RunningFlag
     Dim Draw As Graphics = Me.CreateGraphics
-    Dim Happy As Bitmap
+    Dim ScreenImage As Bitmap
     Dim CloseMe As Boolean = False
     Dim KeyMap As Collections.Hashtable = New Collections.Hashtable
     ''' <summary>
@@ -35,7 +35,7 @@ Public Class Form1
     ''' <summary>
     ''' VB's upper bound gives 17 entries, 0 to 16. Register VF is index 15 and holds flags.
     ''' </summary>
-    Dim Vary(16) As Byte
+    Dim Registers(16) As Byte
     Dim Index As Long
     Dim DelayTimer As Integer
     Dim SoundTimer As Integer
@@ -54,10 +54,10 @@ Public Class Form1
     'screenBitmap is where we store our screen buffer
     Dim screenBitmap As New Bitmap(64, 32)
 
-    'MyEyesAreNotAsGoodAsYours is where we do out upscale and draw from
-    Dim MyEyesAreNotAsGoodAsYours As Bitmap = New Bitmap(256, 128)
-    'Optician is our ability to see.(Make GDI+ Draw)
-    Dim Optician As Graphics = Graphics.FromImage(MyEyesAreNotAsGoodAsYours)
+    'ScaledScreen is where we do our upscale and draw from
+    Dim ScaledScreen As Bitmap = New Bitmap(256, 128)
+    'ScaledGraphics draws on ScaledScreen (Make GDI+ Draw)
+    Dim ScaledGraphics As Graphics = Graphics.FromImage(ScaledScreen)
     ''' <summary>
     ''' True while the mapped key is held; indexed by keypad value 0 to F.
     ''' </summary>
@@ -70,7 +70,7 @@ Public Class Form1
             GoFlag = RunningFlag.Stopped
             MenuItem6.Enabled = True
 
-            Dim BC() As Byte = {&H40, &HA0, &HA0, &HA0, &H40, _
+            Dim HexFont() As Byte = {&H40, &HA0, &HA0, &HA0, &H40, _
                                     &H40, &HC0, &H40, &H40, &HE0, _
                                     &HE0, &H20, &HE0, &H80, &HE0, _
                                     &HE0, &H20, &HE0, &H20, &HE0, _
@@ -88,23 +88,23 @@ Public Class Form1
                                     &HE0, &H80, &HE0, &H80, &H80}
             ' The table fills addresses 0 to 79, below the program load address &H200, so the
             ' loaded program does not overwrite it.
-            BC.CopyTo(FileByteCode, 0)
+            HexFont.CopyTo(FileByteCode, 0)
             Dim ToCopy() As Byte
-            Dim ToStartCopy As Object = 0
-            Dim GrugolTheInept As New System.IO.BinaryReader(New System.IO.FileStream(OpenFileDialog1.FileName, FileMode.Open, FileAccess.Read))
-            ToCopy = GrugolTheInept.ReadBytes(GrugolTheInept.BaseStream.Length())
-            GrugolTheInept.Close()
+            Dim ClearIndex As Object = 0
+            Dim RomReader As New System.IO.BinaryReader(New System.IO.FileStream(OpenFileDialog1.FileName, FileMode.Open, FileAccess.Read))
+            ToCopy = RomReader.ReadBytes(RomReader.BaseStream.Length())
+            RomReader.Close()
             ' Programs always start at &H200, matching the program counter set above.
             ToCopy.CopyTo(FileByteCode, &H200)
-            ToStartCopy = 0
-            While ToStartCopy < 2048
-                ScreenBuffer(ToStartCopy) = 0
-                ToStartCopy += 1
+            ClearIndex = 0
+            While ClearIndex < 2048
+                ScreenBuffer(ClearIndex) = 0
+                ClearIndex += 1
             End While
-            ToStartCopy = 0
-            While ToStartCopy < 16
-                Vary(ToStartCopy) = 0
-                ToStartCopy += 1
+            ClearIndex = 0
+            While ClearIndex < 16
+                Registers(ClearIndex) = 0
+                ClearIndex += 1
             End While
 
             Dim Y As Integer
@@ -128,13 +128,13 @@ Public Class Form1
     ''' emulator loop until the form closes.
     ''' </summary>
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Happy = New Bitmap(64, 32, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+        ScreenImage = New Bitmap(64, 32, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
         ' Nearest-neighbour sampling keeps each emulated pixel a sharp 4×4 block at the 256×128
         ' size. The Half offset keeps edge pixels from being drawn half-size.
-        Optician.InterpolationMode = Drawing.Drawing2D.InterpolationMode.NearestNeighbor
-        Optician.PixelOffsetMode = Drawing.Drawing2D.PixelOffsetMode.Half
+        ScaledGraphics.InterpolationMode = Drawing.Drawing2D.InterpolationMode.NearestNeighbor
+        ScaledGraphics.PixelOffsetMode = Drawing.Drawing2D.PixelOffsetMode.Half
         'Set up our picture box.
-        PictureBox1.BackgroundImage = MyEyesAreNotAsGoodAsYours
+        PictureBox1.BackgroundImage = ScaledScreen
         ' Initialize Keys
         KeyMap.Add(Keys.D1, &H1)
         KeyMap.Add(Keys.D2, &H2)
@@ -158,12 +158,12 @@ Public Class Form1
         'Show our window to the user! Under Mono, Show maps a form during Load only once it is hidden.
         Me.Visible = False
         Me.Show()
-        Dim Almanac As DateTime = System.DateTime.Now
+        Dim LastPassStart As DateTime = System.DateTime.Now
         ' The Load handler drives the whole emulator. DoEvents keeps menus, keys and the timer
         ' working, and the loop only ends when Closing sets CloseMe.
         While Not CloseMe
             Dim MyTime As DateTime = System.DateTime.Now
-            Dim TimePassed As TimeSpan = MyTime.Subtract(Almanac)
+            Dim TimePassed As TimeSpan = MyTime.Subtract(LastPassStart)
             Dim AI As Integer
             If GoFlag = RunningFlag.Running Then
                 Try
@@ -185,10 +185,10 @@ Public Class Form1
             System.Windows.Forms.Application.DoEvents()
             ' The next batch is measured from this pass's start, so time spent executing and
             ' drawing counts toward the next pass.
-            Almanac = MyTime
+            LastPassStart = MyTime
         End While
-        Happy.Dispose()
-        MyEyesAreNotAsGoodAsYours.Dispose()
+        ScreenImage.Dispose()
+        ScaledScreen.Dispose()
         MyBase.Dispose()
     End Sub
 
@@ -211,22 +211,22 @@ Public Class Form1
     End Sub
 
     Function UpdateV()
-        txtV0.Text = CStr(Vary(0))
-        txtV1.Text = CStr(Vary(1))
-        txtV2.Text = CStr(Vary(2))
-        txtV3.Text = CStr(Vary(3))
-        txtV4.Text = CStr(Vary(4))
-        txtV5.Text = CStr(Vary(5))
-        txtV6.Text = CStr(Vary(6))
-        txtV7.Text = CStr(Vary(7))
-        txtV8.Text = CStr(Vary(8))
-        txtV9.Text = CStr(Vary(9))
-        txtVA.Text = CStr(Vary(10))
-        txtVB.Text = CStr(Vary(11))
-        txtVC.Text = CStr(Vary(12))
-        txtVD.Text = CStr(Vary(13))
-        txtVE.Text = CStr(Vary(14))
-        txtVF.Text = CStr(Vary(15))
+        txtV0.Text = CStr(Registers(0))
+        txtV1.Text = CStr(Registers(1))
+        txtV2.Text = CStr(Registers(2))
+        txtV3.Text = CStr(Registers(3))
+        txtV4.Text = CStr(Registers(4))
+        txtV5.Text = CStr(Registers(5))
+        txtV6.Text = CStr(Registers(6))
+        txtV7.Text = CStr(Registers(7))
+        txtV8.Text = CStr(Registers(8))
+        txtV9.Text = CStr(Registers(9))
+        txtVA.Text = CStr(Registers(10))
+        txtVB.Text = CStr(Registers(11))
+        txtVC.Text = CStr(Registers(12))
+        txtVD.Text = CStr(Registers(13))
+        txtVE.Text = CStr(Registers(14))
+        txtVF.Text = CStr(Registers(15))
         txtI.Text = Hex(Index)
         txtCurrentKey.Text = Hex(Instruction)
         txtDelay.Text = CStr(DelayTimer)
@@ -235,13 +235,13 @@ Public Class Form1
 
     Function DrawScreen()
         Dim BitDat As Drawing.Imaging.BitmapData
-        BitDat = Happy.LockBits(New Rectangle(0, 0, 64, 32), Drawing.Imaging.ImageLockMode.WriteOnly, Drawing.Imaging.PixelFormat.Format32bppRgb)
+        BitDat = ScreenImage.LockBits(New Rectangle(0, 0, 64, 32), Drawing.Imaging.ImageLockMode.WriteOnly, Drawing.Imaging.PixelFormat.Format32bppRgb)
         ' 2048 Integers = 64 × 32 pixels, one 4-byte pixel each. A 64-pixel row is 256 bytes, so
         ' rows line up with the bitmap stride.
         System.Runtime.InteropServices.Marshal.Copy(ScreenBuffer, 0, BitDat.Scan0, 2048)
-        Happy.UnlockBits(BitDat)
+        ScreenImage.UnlockBits(BitDat)
         'Draw our screen buffer scaled up to the picture box
-        Optician.DrawImage(Happy, 0, 0, 256, 128)
+        ScaledGraphics.DrawImage(ScreenImage, 0, 0, 256, 128)
         'Invalidating makes the image refresh
         PictureBox1.Invalidate()
     End Function
@@ -301,61 +301,61 @@ Public Class Form1
                 ProgramCounter = (Instruction And &HFFF)
             Case 3
                 ' Skip next instruction if VX = Instruction2
-                If (Vary(VX) = Instruction2) Then
+                If (Registers(VX) = Instruction2) Then
                     ProgramCounter += 2
                 End If
             Case 4
                 ' Skip next instruction if VX <> Instruction2
-                If (Vary(VX) <> Instruction2) Then
+                If (Registers(VX) <> Instruction2) Then
                     ProgramCounter += 2
                 End If
             Case 5
                 'Skip next if Vy = Vx
-                If (Vary(VX) = Vary(VY)) Then
+                If (Registers(VX) = Registers(VY)) Then
                     ProgramCounter += 2
                 End If
             Case 6
                 ' MVI
-                Vary(VX) = Instruction2
+                Registers(VX) = Instruction2
             Case 7
                 ' Add, no carry 
-                Vary(VX) += Instruction2
+                Registers(VX) += Instruction2
             Case 8
                 Select Case Instruction2 And &HF
                     Case 0
-                        Vary(VX) = Vary(VY)
+                        Registers(VX) = Registers(VY)
                     Case 1
-                        Vary(VX) = Vary(VX) Or Vary(VY)
+                        Registers(VX) = Registers(VX) Or Registers(VY)
                     Case 2
-                        Vary(VX) = Vary(VX) And Vary(VY)
+                        Registers(VX) = Registers(VX) And Registers(VY)
                     Case 3
-                        Vary(VX) = Vary(VX) Xor Vary(VY)
+                        Registers(VX) = Registers(VX) Xor Registers(VY)
                     Case 4
                         ' The carry is computed from both operands before VX changes. If VX is
                         ' register 15, the sum then overwrites the flag.
-                        Vary(15) = IIf((CInt(Vary(VX)) + Vary(VY)) > 255, 1, 0)
-                        Vary(VX) += Vary(VY)
+                        Registers(15) = IIf((CInt(Registers(VX)) + Registers(VY)) > 255, 1, 0)
+                        Registers(VX) += Registers(VY)
                     Case 5
                         ' VF is 1 when no borrow occurs: 5 - 3 sets 1, 3 - 5 sets 0.
-                        Vary(15) = IIf(Vary(VX) >= Vary(VY), 1, 0)
-                        Vary(VX) -= Vary(VY)
+                        Registers(15) = IIf(Registers(VX) >= Registers(VY), 1, 0)
+                        Registers(VX) -= Registers(VY)
                     Case 6
                         ' VF receives the bit shifted out of the bottom.
-                        Vary(15) = (Vary(VX) And &H1)
-                        Vary(VX) >>= 1
+                        Registers(15) = (Registers(VX) And &H1)
+                        Registers(VX) >>= 1
                     Case 7
-                        Vary(15) = IIf(Vary(VY) >= Vary(VX), 1, 0)
-                        Vary(VX) = (Vary(VY) - Vary(VX))
+                        Registers(15) = IIf(Registers(VY) >= Registers(VX), 1, 0)
+                        Registers(VX) = (Registers(VY) - Registers(VX))
                     Case &HE
                         ' VF receives the bit shifted out of the top.
-                        Vary(15) = (Vary(VX) And (&H80)) >> 7
-                        Vary(VX) <<= 1
+                        Registers(15) = (Registers(VX) And (&H80)) >> 7
+                        Registers(VX) <<= 1
                     Case Else
                         Throw New Exception("Unsupported 8XXX instruction: " & Instruction.ToString("X4"))
                 End Select
             Case 9
                 'Skip next if Vy <> Vx
-                If (Vary(VX) <> Vary(VY)) Then
+                If (Registers(VX) <> Registers(VY)) Then
                     ProgramCounter += 2
                 End If
             Case 10
@@ -363,50 +363,50 @@ Public Class Form1
                 Index = (Instruction And &HFFF)
             Case 11
                 'JMPB
-                ProgramCounter = (Instruction And &HFFF) + Vary(0)
+                ProgramCounter = (Instruction And &HFFF) + Registers(0)
             Case 12
                 ' RND Vx, Instruction2
-                Vary(VX) = RandomNumberSource.Next And Instruction2
+                Registers(VX) = RandomNumberSource.Next And Instruction2
             Case 13
                 ' DVX X, Y, z
                 ' DRAW
                 ' Get size of draw
-                Vary(15) = 0
-                Dim Trout As Integer = Vary(Instruction1 And &HF)
-                Dim Frog As Integer = Vary(((Instruction2) And &HF0) >> 4)
-                Dim FunkTown As Integer = Instruction2 And &HF
+                Registers(15) = 0
+                Dim SpriteX As Integer = Registers(Instruction1 And &HF)
+                Dim SpriteY As Integer = Registers(((Instruction2) And &HF0) >> 4)
+                Dim SpriteRows As Integer = Instruction2 And &HF
                 ' Draws one sprite row per byte from Index, and the low nibble gives the row
                 ' count.
-                For Toad As Integer = 0 To FunkTown - 1
+                For Row As Integer = 0 To SpriteRows - 1
                     ' Get Byte of sprite at position Index
-                    Dim ByGoly As Byte = FileByteCode(Index + Toad)
+                    Dim SpriteByte As Byte = FileByteCode(Index + Row)
                     ' Draw paint that doesn't stink :)
-                    For NotSoGood As Integer = Trout To Trout + 7
+                    For PixelX As Integer = SpriteX To SpriteX + 7
                         ' Reads bits most significant first; the shift below moves the next bit
                         ' into &H80.
-                        Dim MeEither As Boolean = CBool(((ByGoly And &H80) <> 0))
-                        ByGoly <<= 1
+                        Dim PixelSet As Boolean = CBool(((SpriteByte And &H80) <> 0))
+                        SpriteByte <<= 1
                         ' Is this pixel drawable?
-                        If MeEither Then
+                        If PixelSet Then
 
                             ' X wraps with &H3F and Y with &H1F, so sprites wrap around the 64×32
                             ' screen. For example, X = 65 lands on column 1, and buffer position =
                             ' x + y × 64.
-                            Dim CalcPos As Integer = ((NotSoGood And &H3F) + ((((Toad + Frog) And &H1F)) * (64)))
-                            Dim Crayoland As Object = ScreenBuffer(CalcPos)
+                            Dim CalcPos As Integer = ((PixelX And &H3F) + ((((Row + SpriteY) And &H1F)) * (64)))
+                            Dim Pixel As Object = ScreenBuffer(CalcPos)
                             ' Check if current pixel is on
-                            If Crayoland = 0 Then
+                            If Pixel = 0 Then
                                 ' Off, toggle to on
-                                Crayoland = &HFFFFFF
+                                Pixel = &HFFFFFF
                             Else
                                 ' On, toggle to off
-                                Crayoland = &H0
+                                Pixel = &H0
                                 ' VF is set only when a lit pixel is turned off.
-                                Vary(15) = 1
+                                Registers(15) = 1
                             End If
 
                             'Set pixel in screen buffer
-                            ScreenBuffer(CalcPos) = Crayoland
+                            ScreenBuffer(CalcPos) = Pixel
                         End If
                     Next
                 Next
@@ -414,11 +414,11 @@ Public Class Form1
             Case 14
                 Select Case (Instruction2)
                     Case &H9E
-                        If KeyGrid(Vary(Instruction1 And &HF)) Then
+                        If KeyGrid(Registers(Instruction1 And &HF)) Then
                             ProgramCounter += 2
                         End If
                     Case &HA1
-                        If Not KeyGrid(Vary(Instruction1 And &HF)) Then
+                        If Not KeyGrid(Registers(Instruction1 And &HF)) Then
                             ProgramCounter += 2
                         End If
                     Case Else
@@ -427,34 +427,34 @@ Public Class Form1
             Case 15
                 Select Case Instruction2
                     Case &H7
-                        Vary(VX) = DelayTimer
+                        Registers(VX) = DelayTimer
                     Case &HA
-                        Dim Rabb As Boolean = False
+                        Dim KeyFound As Boolean = False
                         Dim KeyIdx As Integer
                         For KeyIdx = 0 To 15
                             If KeyGrid(KeyIdx) Then
-                                Vary(Instruction1 And &HF) = KeyIdx
-                                Rabb = True
+                                Registers(Instruction1 And &HF) = KeyIdx
+                                KeyFound = True
                                 Exit For
                             End If
                         Next
-                        If Not Rabb Then
+                        If Not KeyFound Then
                             ' With no key held, stepping back 2 re-runs this instruction next
                             ' time. That waits for a key without blocking the UI loop.
                             ProgramCounter -= 2
                         End If
                     Case &H15
-                        DelayTimer = Vary(VX)
+                        DelayTimer = Registers(VX)
                     Case &H18
-                        SoundTimer = Vary(VX)
+                        SoundTimer = Registers(VX)
                     Case &H1E
-                        Index += CType(Vary(VX), Integer)
+                        Index += CType(Registers(VX), Integer)
                     Case &H29
                         ' Points at the VX-th 5-byte group of the table copied to address 0: VX =
                         ' 3 gives Index 15.
-                        Index = (Vary(VX)) * 5 'VX holds the character to dislpay in Index
+                        Index = (Registers(VX)) * 5 'VX holds the character to dislpay in Index
                     Case &H33
-                        Dim Temp As Integer = Vary(VX)
+                        Dim Temp As Integer = Registers(VX)
                         'VX holds the decimal to be broken down
                         'Store bcd higher ordder at Index
                         FileByteCode(Index + 0) = Math.Floor((Temp) / 100)
@@ -467,12 +467,12 @@ Public Class Form1
                         ' The range is inclusive, so registers 0 through VX (VX + 1 of them) are
                         ' copied. Index is left unchanged.
                         For i As Integer = 0 To VX
-                            FileByteCode(Index + i) = Vary(i)
+                            FileByteCode(Index + i) = Registers(i)
                         Next
                     Case &H65
                         'Bottom of page 7
                         For i As Integer = 0 To VX
-                            Vary(i) = FileByteCode(Index + i)
+                            Registers(i) = FileByteCode(Index + i)
                         Next
 
                     Case Else
@@ -484,9 +484,9 @@ Public Class Form1
     Private Sub KeyStateChanged(ByVal keyChanged As Keys, ByVal isDown As Boolean)
         ' The Hashtable gives Nothing for unmapped keys, so only the 16 mapped keys change
         ' KeyGrid.
-        Dim Peppers = KeyMap(keyChanged)
-        If Peppers Is Nothing Then Exit Sub
-        KeyGrid(CInt(Peppers)) = isDown
+        Dim KeypadValue = KeyMap(keyChanged)
+        If KeypadValue Is Nothing Then Exit Sub
+        KeyGrid(CInt(KeypadValue)) = isDown
     End Sub
 
     ' Handles key down
@@ -528,7 +528,7 @@ Public Class Form1
         End While
         j = 0
         While j < 16
-            Vary(j) = 0
+            Registers(j) = 0
             j += 1
         End While
         Dim Y As Integer
