@@ -118,7 +118,6 @@ Public Class Form1
                         screenBitmap.SetPixel(X, Y, Color.White)
                     End If
                 Next
-                X.ToString()
             Next
         End If
     End Sub
@@ -259,12 +258,12 @@ Public Class Form1
     End Sub
 
     Function ProcessInstruction2()
-        ' 2B- Use a stack to implement sub and rts
+        ' Use a stack to implement sub and rts
         Instruction1 = (FileByteCode(ProgramCounter))
         Instruction2 = (FileByteCode(ProgramCounter + 1))
-        Instruction = CInt(Instruction1)
+        Instruction = Instruction1
         ' Combines the two bytes high byte first: &H12 and &H34 give &H1234.
-        Instruction = (Instruction << 8) + CInt(Instruction2)
+        Instruction = (Instruction << 8) + Instruction2
         Dim VX As Integer, VY As Integer
         VX = (Instruction1 And &HF)
         VY = (Instruction2 >> 4) And &HF
@@ -384,7 +383,7 @@ Public Class Form1
                     For PixelX As Integer = SpriteX To SpriteX + 7
                         ' Reads bits most significant first; the shift below moves the next bit
                         ' into &H80.
-                        Dim PixelSet As Boolean = CBool(((SpriteByte And &H80) <> 0))
+                        Dim PixelSet As Boolean = (SpriteByte And &H80) <> 0
                         SpriteByte <<= 1
                         ' Is this pixel drawable?
                         If PixelSet Then
@@ -448,7 +447,7 @@ Public Class Form1
                     Case &H18
                         SoundTimer = Registers(VX)
                     Case &H1E
-                        Index += CType(Registers(VX), Integer)
+                        Index += Registers(VX)
                     Case &H29
                         ' Points at the VX-th 5-byte group of the table copied to address 0: VX =
                         ' 3 gives Index 15.
